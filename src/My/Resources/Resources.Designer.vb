@@ -70,12 +70,12 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Sucht eine lokalisierte Ressource vom Typ System.Byte[].
+        '''  Sucht eine lokalisierte Ressource vom Typ System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property Help() As Byte()
+        Friend ReadOnly Property Help() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Help", resourceCulture)
-                Return CType(obj,Byte())
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
         
@@ -90,12 +90,12 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Sucht eine lokalisierte Ressource vom Typ System.Byte[].
+        '''  Sucht eine lokalisierte Ressource vom Typ System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property Info() As Byte()
+        Friend ReadOnly Property Info() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Info", resourceCulture)
-                Return CType(obj,Byte())
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
         
@@ -130,12 +130,12 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Sucht eine lokalisierte Ressource vom Typ System.Byte[].
+        '''  Sucht eine lokalisierte Ressource vom Typ System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property OpenBackupFolder() As Byte()
+        Friend ReadOnly Property OpenBackupFolder() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("OpenBackupFolder", resourceCulture)
-                Return CType(obj,Byte())
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
         
@@ -150,12 +150,12 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Sucht eine lokalisierte Ressource vom Typ System.Byte[].
+        '''  Sucht eine lokalisierte Ressource vom Typ System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property Options() As Byte()
+        Friend ReadOnly Property Options() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Options", resourceCulture)
-                Return CType(obj,Byte())
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
         
@@ -180,12 +180,12 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Sucht eine lokalisierte Ressource vom Typ System.Drawing.Icon ähnelnden Typs (Bitmap).
+        '''  Sucht eine lokalisierte Ressource vom Typ System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property Toggle_OFF() As System.Drawing.Icon
+        Friend ReadOnly Property Toggle_OFF() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Toggle_OFF", resourceCulture)
-                Return CType(obj,System.Drawing.Icon)
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
         
@@ -200,12 +200,12 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Sucht eine lokalisierte Ressource vom Typ System.Byte[].
+        '''  Sucht eine lokalisierte Ressource vom Typ System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property Toggle_ON() As Byte()
+        Friend ReadOnly Property Toggle_ON() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Toggle_ON", resourceCulture)
-                Return CType(obj,Byte())
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
         
