@@ -24,7 +24,7 @@ Module Host
                                                  Do
                                                      strLine = Console.ReadLine()
                                                      objUI.BeginInvoke(New Action(Of String)(AddressOf RunCommand), If(strLine, "quit"))
-                                                 Loop Until strLine Is Nothing
+                                                 Loop Until strLine Is Nothing OrElse strLine = "quit"
                                              End Sub) With {.IsBackground = True}
         thrInput.Start()
         Application.Run()
@@ -74,11 +74,20 @@ Module Host
                 Case "" : Return
                 Case Else : Console.WriteLine("Unknown command: " & strCmd)
             End Select
-            Console.WriteLine("ok: " & strLine & If(objWord.Documents.Count > 0, " [" & objWord.ActiveDocument.FullName & If(objWord.ActiveDocument.Saved, ", saved]", ", changed]"), ""))
+            Console.WriteLine("ok: " & strLine & DocumentState())
         Catch ex As Exception
             Console.WriteLine("failed: " & strLine & ": " & ex.Message)
         End Try
     End Sub
+
+    ''' <summary>The active document and whether it is saved; nothing while none is open or Word is busy.</summary>
+    Private Function DocumentState() As String
+        Try
+            Return " [" & objWord.ActiveDocument.FullName & If(objWord.ActiveDocument.Saved, ", saved]", ", changed]")
+        Catch
+            Return ""
+        End Try
+    End Function
 
     Private Sub ClickIn(frmDialog As Form, strText As String)
         For Each objCtrl In AllControls(frmDialog)

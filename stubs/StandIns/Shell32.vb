@@ -1,5 +1,6 @@
 ' Stand-in for the Windows Shell's COM library (Shell32), which can't be had here: just the path to a
-' shortcut's target, which modALLAutoBackup.ResolveLink asks for. A shortcut here is a symbolic link.
+' shortcut's target, which modALLAutoBackup.ResolveLink asks for. A shortcut here is a symbolic link; Windows
+' separators in its folder are read as /.
 Imports System.Runtime.InteropServices
 
 Namespace Shell32
@@ -22,7 +23,7 @@ Namespace Shell32
         Friend strPath As String
 
         Public Function Item(Optional index As Object = Nothing) As FolderItem
-            Return New FolderItem With {.strFile = IO.Path.Combine(strPath, index)}
+            Return New FolderItem With {.strFile = IO.Path.Combine(Replace(strPath, "\", "/"), index)}
         End Function
     End Class
 
