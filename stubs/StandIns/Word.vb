@@ -119,8 +119,6 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Documents
-        Implements IEnumerable
-
         Private ReadOnly objApp As Application
         Friend ReadOnly lstDocs As New List(Of Document)
 
@@ -148,10 +146,6 @@ Namespace Microsoft.Office.Interop.Word
             lstDocs.Add(objDoc)
             objApp.Activate(objDoc)
             Return objDoc
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return lstDocs.GetEnumerator
         End Function
     End Class
 
@@ -264,12 +258,6 @@ Namespace Microsoft.Office.Interop.Word
         Friend Sub New(doc As Document)
             objDoc = doc
         End Sub
-
-        Public ReadOnly Property Text As String
-            Get
-                Return objDoc.Text
-            End Get
-        End Property
 
         Public Sub InsertAfter(strText As String)
             objDoc.Text &= strText
