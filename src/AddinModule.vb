@@ -228,9 +228,9 @@ Partial Public Class AddinModule
         ' Large buttons ("0") get a two-line caption, and small buttons get a single line joined
         ' by a comma.
         If strTemp = "0" Then
-            rbtnOnOff.Caption = IIf(CurrLang = 0, IIf(IsActive, "Status: Aktiv", "Status: Inaktiv") & vbNewLine & IIf(IsActive, "Ausschalten", "Einschalten"), IIf(IsActive, "Status: Activ", "Status: Inactive") & vbNewLine & IIf(IsActive, "Switch OFF", "Switch ON"))
+            rbtnOnOff.Caption = IIf(CurrLang = 0, IIf(IsActive, "Status: Aktiv", "Status: Inaktiv") & vbNewLine & IIf(IsActive, "Ausschalten", "Einschalten"), IIf(IsActive, "Status: Active", "Status: Inactive") & vbNewLine & IIf(IsActive, "Switch OFF", "Switch ON"))
         Else
-            rbtnOnOff.Caption = IIf(CurrLang = 0, IIf(IsActive, "Status: Aktiv, ", "Status: Inaktiv, ") & IIf(IsActive, "Ausschalten", "Einschalten"), IIf(IsActive, "Status: Activ, ", "Status: Inactive, ") & IIf(IsActive, "switch off", "switch on"))
+            rbtnOnOff.Caption = IIf(CurrLang = 0, IIf(IsActive, "Status: Aktiv, ", "Status: Inaktiv, ") & IIf(IsActive, "Ausschalten", "Einschalten"), IIf(IsActive, "Status: Active, ", "Status: Inactive, ") & IIf(IsActive, "switch off", "switch on"))
         End If
     End Sub
 

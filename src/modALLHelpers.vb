@@ -262,6 +262,7 @@ Public Module modALLHelpers
     End Sub
 
     Public Sub ShowHelp()
+        GetTitleText()
         runURL(DOCFile, ProcessWindowStyle.Normal, False)
     End Sub
 

@@ -21,6 +21,8 @@ Module Host
         Console.WriteLine("Word " & intVersion & " runs with the add-in " & objAddin.GetProgID())
         Dim thrInput As New Threading.Thread(Sub()
                                                  Dim strLine As String
+                                                 ' Each command runs in Word's context, not this thread's (culture).
+                                                 Threading.ExecutionContext.SuppressFlow()
                                                  Do
                                                      strLine = Console.ReadLine()
                                                      objUI.BeginInvoke(New Action(Of String)(AddressOf RunCommand), If(strLine, "quit"))
@@ -53,6 +55,7 @@ Module Host
                 Case "print" : objWord.ActiveDocument.PrintOut()
                 Case "activate" : objWord.ActiveDocument.Activate()
                 Case "ribbon"
+                    Console.WriteLine(objAddin.RibbonXml)
                     For Each objCtrl In objAddin.GetContainer().Components.OfType(Of ADXRibbonControl)()
                         Console.WriteLine(objCtrl.Id & " | " & Replace(objCtrl.Caption, vbNewLine, " / ") & " | " & objCtrl.Size.ToString & " | glyph " & If(objCtrl.Glyph Is Nothing, "none", "set"))
                     Next

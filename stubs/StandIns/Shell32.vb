@@ -1,6 +1,6 @@
 ' Stand-in for the Windows Shell's COM library (Shell32), which can't be had here: just the path to a
-' shortcut's target, which modALLAutoBackup.ResolveLink asks for. A shortcut here is a symbolic link; Windows
-' separators in its folder are read as /.
+' shortcut's target, which modALLAutoBackup.ResolveLink asks for. A shortcut here is a .lnk file whose text
+' is its target's path; Windows separators in its folder are read as /.
 Imports System.Runtime.InteropServices
 
 Namespace Shell32
@@ -30,18 +30,11 @@ Namespace Shell32
     Public Class FolderItem
         Friend strFile As String
 
-        <DllImport("libc", SetLastError:=True)>
-        Private Shared Function readlink(path As String, buf As Byte(), size As IntPtr) As IntPtr
-        End Function
-
         ''' <summary>Throws for anything that is not a shortcut.</summary>
         Public ReadOnly Property GetLink As ShellLinkObject
             Get
-                Dim buf(4095) As Byte
-                Dim intLen = readlink(strFile, buf, New IntPtr(buf.Length)).ToInt32
-                If intLen < 0 Then Throw New COMException("Not a shortcut: " & strFile)
-                Dim strTarget = Text.Encoding.UTF8.GetString(buf, 0, intLen)
-                Return New ShellLinkObject With {.Path = IO.Path.Combine(IO.Path.GetDirectoryName(strFile), strTarget)}
+                If Not strFile.EndsWith(".lnk", StringComparison.OrdinalIgnoreCase) OrElse Not IO.File.Exists(strFile) Then Throw New COMException("Not a shortcut: " & strFile)
+                Return New ShellLinkObject With {.Path = IO.Path.Combine(IO.Path.GetDirectoryName(strFile), IO.File.ReadAllText(strFile).Trim)}
             End Get
         End Property
     End Class
