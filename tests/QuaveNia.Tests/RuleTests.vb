@@ -109,7 +109,7 @@ Public Class LicenceTests
 
 End Class
 
-''' <summary>The options dialog: stored changes and the switch to English.</summary>
+''' <summary>The options dialog: stored changes and the switch to English (ribbon and help follow).</summary>
 Public Class OptionsTests
     Inherits AddinTest
 
@@ -153,6 +153,10 @@ Public Class OptionsTests
         Assert.Equal("1", GetSetting("SmartTools", "WdAutoBackup", "CurrLang", ""))
         Assert.Equal(1, CurrLang)
         Assert.NotEqual(strGermanCaption, RibbonControl("rbtnOpenFolder").Caption)
+        Assert.StartsWith("Status: Active" & vbNewLine, RibbonControl("rbtnOnOff").Caption)
+        objAddin.ClickControl("rbtnHelp")
+        Assert.True(WaitFor(Function() File.Exists(strExplorerLog)))
+        Assert.EndsWith("AutoBackup_en.html", File.ReadAllText(strExplorerLog).Trim)
     End Sub
 
 End Class
