@@ -275,6 +275,7 @@ Partial Public Class AddinModule
             With objfrm
                 .ShowDialog()
                 s = .Tag
+                .Dispose()
             End With
             DoEvents()
 
@@ -393,39 +394,6 @@ Partial Public Class AddinModule
                 End If
             End If
 
-            ' Old backups are deleted before the new name is built and before the confirmation
-            ' prompt. If the user then answers No, the older copies are already gone.
-            If DelPrevBackups Then
-                gobjLogger.Info("DelPrevBackups: True...")
-                ' alle Dateien mit Datum 00-00-00 löschen
-                Dim dirinfo As New IO.DirectoryInfo(gstrBackupFolder)
-                strMask = ""
-                If DoDate Then
-                    If DateInFront Then
-                        ' Matches names built at 645, for example "yyyy-MM-dd  HH-mm-ss - Report"
-                        ' plus the extension. The two spaces between date and time must stay the
-                        ' same in both places.
-                        strMask = "????-??-??  ??-??-?? - " & IO.Path.GetFileNameWithoutExtension(strBackupName)
-                    Else
-                        ' Matches names built at 647, for example "Report - yyyy-MM-dd  HH-mm-ss"
-                        ' plus the extension.
-                        strMask = IO.Path.GetFileNameWithoutExtension(strBackupName) & " - ????-??-??  ??-??-??"
-                    End If
-                Else
-                    If DoRunNum Then
-                        strMask = IO.Path.GetFileNameWithoutExtension(strBackupName) & " -?????"
-                    End If
-                End If
-                ' ".doc*" covers .doc, .docx and .docm.
-                strMask &= IIf(GetApplicationName = "Word", ".doc*", ".xl*")
-                gobjLogger.Info("Checking: " & strMask)
-                Dim aryOldBackups() As IO.FileInfo = dirinfo.GetFiles(strMask)
-                For Each objOldBackup As IO.FileInfo In aryOldBackups
-                    gobjLogger.Info("Deleting: " & objOldBackup.FullName)
-                    IO.File.Delete(objOldBackup.FullName)
-                Next
-            End If
-
             If DoDate Then
                 If DateInFront Then
                     strBackupName = Format(Now(), "yyyy-MM-dd  HH-mm-ss") & " - " & strBackupName
@@ -461,6 +429,39 @@ Partial Public Class AddinModule
                 End If
             End If
 
+            ' Old backups are deleted only once the backup is confirmed, just before the copy, so an
+            ' answer of No or Deactivate keeps them.
+            If DelPrevBackups Then
+                gobjLogger.Info("DelPrevBackups: True...")
+                ' alle Dateien mit Datum 00-00-00 löschen
+                Dim dirinfo As New IO.DirectoryInfo(gstrBackupFolder)
+                strMask = ""
+                If DoDate Then
+                    If DateInFront Then
+                        ' Matches names built at 645, for example "yyyy-MM-dd  HH-mm-ss - Report"
+                        ' plus the extension. The two spaces between date and time must stay the
+                        ' same in both places.
+                        strMask = "????-??-??  ??-??-?? - " & IO.Path.GetFileNameWithoutExtension(FilenameOnly(filename))
+                    Else
+                        ' Matches names built at 647, for example "Report - yyyy-MM-dd  HH-mm-ss"
+                        ' plus the extension.
+                        strMask = IO.Path.GetFileNameWithoutExtension(FilenameOnly(filename)) & " - ????-??-??  ??-??-??"
+                    End If
+                Else
+                    If DoRunNum Then
+                        strMask = IO.Path.GetFileNameWithoutExtension(FilenameOnly(filename)) & " -?????"
+                    End If
+                End If
+                ' ".doc*" covers .doc, .docx and .docm.
+                strMask &= IIf(GetApplicationName = "Word", ".doc*", ".xl*")
+                gobjLogger.Info("Checking: " & strMask)
+                Dim aryOldBackups() As IO.FileInfo = dirinfo.GetFiles(strMask)
+                For Each objOldBackup As IO.FileInfo In aryOldBackups
+                    gobjLogger.Info("Deleting: " & objOldBackup.FullName)
+                    IO.File.Delete(objOldBackup.FullName)
+                Next
+            End If
+
             Try
                 ' A URL cannot be copied with FileCopy. The document is opened read-only in a
                 ' separate Word instance and saved to the backup path, without adding it to the
@@ -490,6 +491,13 @@ Partial Public Class AddinModule
                 gobjLogger.Error("! Error creating backup: " & Err.Description & vbNewLine & "  " & filename & vbNewLine & "  " & strBackupDest)
                 strMessage = IIf(CurrLang = 0, "Fehler beim Anlegen des Backups: " & Err.Description & vbNewLine & vbNewLine & filename & vbNewLine & strBackupDest, "Error creating backup: " & Err.Description & vbNewLine & vbNewLine & filename & vbNewLine & strBackupDest)
                 MsgBoxEx(strMessage, Nothing, eIcons.vbStop, 0, 0, False, txtTitel, "", "", -1, -1, 0, Nothing, False, False, False)
+            Finally
+                ' After an error in the online branch too, the separate instance ends and the flag clears.
+                IsMySaveAs = False
+                If Not IsNothing(wdApp) Then
+                    wdApp.Quit()
+                    Runtime.InteropServices.Marshal.ReleaseComObject(wdApp)
+                End If
             End Try
 
 ' The exclusion check and the No and Deactivate answers jump here, skipping the copy.
@@ -575,33 +583,6 @@ CB_On_ERR_Exit:
             End If
         End If
 
-        If DelPrevBackups Then
-            gobjLogger.Info("DelPrevBackups: True...")
-            ' alle Dateien mit Datum 00-00-00 löschen
-            Dim dirinfo As New IO.DirectoryInfo(gstrBackupFolder)
-            strMask = ""
-            If DoDate Then
-                If DateInFront Then
-                    ' Must keep the same layout as the name built at 800, including the two spaces
-                    ' between date and time.
-                    strMask = "????-??-??  ??-??-?? - " & IO.Path.GetFileNameWithoutExtension(strBackupName)
-                Else
-                    strMask = IO.Path.GetFileNameWithoutExtension(strBackupName) & " - ????-??-??  ??-??-??"
-                End If
-            Else
-                If DoRunNum Then
-                    strMask = IO.Path.GetFileNameWithoutExtension(strBackupName) & " -?????"
-                End If
-            End If
-            strMask &= IIf(GetApplicationName = "Word", ".doc*", ".xl*")
-            gobjLogger.Info("Checking: " & strMask)
-            Dim aryOldBackups() As IO.FileInfo = dirinfo.GetFiles(strMask)
-            For Each objOldBackup As IO.FileInfo In aryOldBackups
-                gobjLogger.Info("Deleting: " & objOldBackup.FullName)
-                IO.File.Delete(objOldBackup.FullName)
-            Next
-        End If
-
         If DoDate Then
             If DateInFront Then
                 strBackupName = Format(Now(), "yyyy-MM-dd  HH-mm-ss") & " - " & strBackupName
@@ -635,6 +616,33 @@ CB_On_ERR_Exit:
                 UpdateRibbonUI()
                 GoTo CB_On_ERR_Exit
             End If
+        End If
+        ' Old backups are deleted only once the backup is confirmed, just before the copy.
+        If DelPrevBackups Then
+            gobjLogger.Info("DelPrevBackups: True...")
+            ' alle Dateien mit Datum 00-00-00 löschen
+            Dim dirinfo As New IO.DirectoryInfo(gstrBackupFolder)
+            strMask = ""
+            If DoDate Then
+                If DateInFront Then
+                    ' Must keep the same layout as the name built at 800, including the two spaces
+                    ' between date and time.
+                    strMask = "????-??-??  ??-??-?? - " & IO.Path.GetFileNameWithoutExtension(FilenameOnly(strFilename))
+                Else
+                    strMask = IO.Path.GetFileNameWithoutExtension(FilenameOnly(strFilename)) & " - ????-??-??  ??-??-??"
+                End If
+            Else
+                If DoRunNum Then
+                    strMask = IO.Path.GetFileNameWithoutExtension(FilenameOnly(strFilename)) & " -?????"
+                End If
+            End If
+            strMask &= IIf(GetApplicationName = "Word", ".doc*", ".xl*")
+            gobjLogger.Info("Checking: " & strMask)
+            Dim aryOldBackups() As IO.FileInfo = dirinfo.GetFiles(strMask)
+            For Each objOldBackup As IO.FileInfo In aryOldBackups
+                gobjLogger.Info("Deleting: " & objOldBackup.FullName)
+                IO.File.Delete(objOldBackup.FullName)
+            Next
         End If
         ' Errors are resumed silently in this handler, so Err is cleared here. Err.Number at 846
         ' then reflects only the copy step.

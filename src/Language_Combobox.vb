@@ -156,6 +156,8 @@ Public Class LanguageComboBox
             Dim item As LanguageComboBoxItem = Items.Item(e.Index)
 
             If Not (item Is Nothing) Then
+                ' One brush for this item's text, released at the end.
+                Dim objBrush As New SolidBrush(e.ForeColor)
                 ' set some properies for g
                 e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
                 ' check if images should be drawn
@@ -185,24 +187,25 @@ Public Class LanguageComboBox
                             ' The text starts after this item's own MaxImageWidth, not after the
                             ' widest image in the list. For images 16 and 24 pixels wide, set
                             ' MaxImageWidth to 24 on both so their text lines up.
-                            e.Graphics.DrawString(item.Text, e.Font, New SolidBrush(e.ForeColor), r.Left + item.MaxImageWidth, (r.Top + (r.Height - yHeight) / 2))
+                            e.Graphics.DrawString(item.Text, e.Font, objBrush, r.Left + item.MaxImageWidth, (r.Top + (r.Height - yHeight) / 2))
                             Exit Select
                         Case ImageAlignment.Right
 
-                            e.Graphics.DrawString(item.Text, e.Font, New SolidBrush(e.ForeColor), r.Left, (r.Top + (r.Height - yHeight) / 2))
-                            e.Graphics.DrawImage(item.Image, e.Bounds.Right - item.Image.Width, e.Bounds.Top)
+                            e.Graphics.DrawString(item.Text, e.Font, objBrush, r.Left, (r.Top + (r.Height - yHeight) / 2))
+                            e.Graphics.DrawImage(item.Image, e.Bounds.Right - item.Image.Width, e.Bounds.Top + yHeightOffset)
                             Exit Select
                         Case Else
 
-                            e.Graphics.DrawString(item.Text, e.Font, New SolidBrush(e.ForeColor), e.Bounds.Left, e.Bounds.Top)
+                            e.Graphics.DrawString(item.Text, e.Font, objBrush, e.Bounds.Left, e.Bounds.Top)
                             Exit Select
                     End Select
 
                 Else
 
                     ' draw only text
-                    e.Graphics.DrawString(item.Text, e.Font, New SolidBrush(e.ForeColor), r.Left, r.Top)
+                    e.Graphics.DrawString(item.Text, e.Font, objBrush, r.Left, r.Top)
                 End If
+                objBrush.Dispose()
             End If
         End If
 
@@ -217,10 +220,11 @@ Public Class LanguageComboBox
         On Error Resume Next
         Dim i As Integer
 
+        If strText Is Nothing Then Exit Sub
         For i = 0 To Items.Count - 1
             ' StartsWith with one string argument compares case-sensitively using the current
             ' culture.
-            If ((CType(Items.Item(i), LanguageComboBoxItem)).Text.StartsWith(strText)) Then
+            If ((CType(Items.Item(i), LanguageComboBoxItem)).Text?.StartsWith(strText)) Then
                 MyBase.SelectedIndex = i
                 Exit For
             End If

@@ -79,8 +79,8 @@ Public Class clsExecProg
     'Properties
     Public ReadOnly Property EPErrorNum() As Integer
         Get
-            ' Set only when a start fails and a process object exists. ExecProg never resets it,
-            ' so read it only when EPError is True.
+            ' Set only when a start fails: the exit code of a process object, else the error
+            ' number. Read it only when EPError is True.
             EPErrorNum = ep_ErrorNum
         End Get
     End Property
@@ -175,23 +175,30 @@ Public Class clsExecProg
 
         End With
 
+        ' Cleared first, so a failed start leaves no earlier process behind.
+        prc = Nothing
         prc = System.Diagnostics.Process.Start(p)
+        Dim prcStarted As System.Diagnostics.Process = prc
 
         If Err.Number <> 0 Then
             ep_Error = True
             If prc IsNot Nothing Then
                 ep_ErrorNum = prc.ExitCode
+            Else
+                ep_ErrorNum = Err.Number
             End If
             gobjLogger.Info("EP: Process not started: " & Err.Description)
         Else
             gobjLogger.Info("EP: Process started successfully...")
-            If WaitForExit Then
+            ' With no process object (the file went to a program already running) there is
+            ' nothing to wait for.
+            If WaitForExit And prcStarted IsNot Nothing Then
                 gobjLogger.Info("EP: WaitForExit...")
                 ' Polls instead of blocking, so the message loop keeps running and the UI stays
                 ' responsive. Event handlers can run during the wait, including one that calls
-                ' ExecProg again and replaces prc. The 5 ms sleep stops the loop from keeping a
-                ' core busy.
-                Do Until prc.HasExited
+                ' ExecProg again and replaces prc; the loop polls this call's own process. The 5 ms
+                ' sleep stops the loop from keeping a core busy.
+                Do Until prcStarted.HasExited
                     DoEvents()
                     System.Threading.Thread.Sleep(5)
                 Loop

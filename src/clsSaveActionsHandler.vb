@@ -23,7 +23,7 @@ Public Class clsSaveActionsHandler
     Public Event AfterSaveEvent As AfterSaveDelegate
 
     Private WithEvents myWordApp As Word.Application
-    Private WithEvents myBGW As System.ComponentModel.BackgroundWorker = Nothing
+    Private myBGW As System.ComponentModel.BackgroundWorker = Nothing
 
     Public isQuitting As Boolean = False
     Public isLastDoc As Boolean = False
@@ -61,7 +61,7 @@ Public Class clsSaveActionsHandler
         End Try
     End Sub
 
-    Private Sub myBGW_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles myBGW.RunWorkerCompleted
+    Private Sub myBGW_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         Dim Paras As New stBGWParas
 
         Try
@@ -85,16 +85,18 @@ Public Class clsSaveActionsHandler
 
     End Sub
 
-    Private Sub myBGW_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles myBGW.DoWork
+    Private Sub myBGW_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
         Dim Paras As New stBGWParas
+        ' This call's own worker: myBGW may already hold the worker of a later save.
+        Dim objBGW As System.ComponentModel.BackgroundWorker = sender
 
         Try
             Paras = DirectCast(e.Argument, stBGWParas)
             gobjLogger.Info("BGW/Start...")
 
             If Paras.SaveAsUI = True Then
-                Do While Not myBGW.CancellationPending And IsBusy()
-                    If myBGW.CancellationPending Then
+                Do While Not objBGW.CancellationPending And IsBusy()
+                    If objBGW.CancellationPending Then
                         e.Cancel = True
                         Paras.Result = eBGWResult.Canceled
                         Return
@@ -106,8 +108,8 @@ Public Class clsSaveActionsHandler
 
             ' A status above zero means a background save is still pending. The loop checks it
             ' every millisecond.
-            Do While Not myBGW.CancellationPending And myWordApp.BackgroundSavingStatus > 0
-                If myBGW.CancellationPending Then
+            Do While Not objBGW.CancellationPending And myWordApp.BackgroundSavingStatus > 0
+                If objBGW.CancellationPending Then
                     e.Cancel = True
                     Paras.Result = eBGWResult.Canceled
                     Return
@@ -118,6 +120,8 @@ Public Class clsSaveActionsHandler
 
         Catch ex As Exception
             gobjLogger.Error("! SAH/DoWork/1: ", ex)
+            myWordApp.Options.BackgroundSave = orgBackgroundSave
+            e.Result = Paras
             Return
         End Try
 
@@ -188,7 +192,9 @@ Public Class clsSaveActionsHandler
         Try
             gobjLogger.Info("SAH/DocumentBeforeSave...")
 
-            orgBackgroundSave = myWordApp.Options.BackgroundSave
+            ' While an earlier worker runs, BackgroundSave is still forced on: the user's value
+            ' kept then stays.
+            If myBGW Is Nothing OrElse Not myBGW.IsBusy Then orgBackgroundSave = myWordApp.Options.BackgroundSave
             ' The worker polls BackgroundSavingStatus. The original value is put back in DoWork's
             ' Finally or after the last-document save. Only one value is kept, so overlapping
             ' saves share it.
@@ -208,8 +214,11 @@ Public Class clsSaveActionsHandler
                         objDialog = gobjWord.Dialogs.Item(Word.WdWordDialog.wdDialogFileSaveAs)
                         objButton = objDialog.Display
                         ' -1 is the dialog's OK result. Any other button returns with Word's save
-                        ' cancelled and no event raised.
-                        If objButton <> -1 Then Return
+                        ' cancelled, BackgroundSave put back and no event raised.
+                        If objButton <> -1 Then
+                            myWordApp.Options.BackgroundSave = orgBackgroundSave
+                            Return
+                        End If
                         objDialog.Execute()
                     Else
                         If isPath Then Doc.Save()
@@ -230,9 +239,11 @@ Public Class clsSaveActionsHandler
                 Paras.SavedToPath = ""
                 Paras.IsClosed = False
                 Paras.Result = eBGWResult.Undefined
-                ' A new worker is created for each save. Assigning it to the WithEvents field
-                ' unhooks the previous worker's handlers.
+                ' A new worker is created for each save, with its own handlers, so a previous
+                ' worker still running reports its save too.
                 myBGW = New System.ComponentModel.BackgroundWorker
+                AddHandler myBGW.DoWork, AddressOf myBGW_DoWork
+                AddHandler myBGW.RunWorkerCompleted, AddressOf myBGW_RunWorkerCompleted
                 With myBGW
                     .WorkerSupportsCancellation = True
                     .RunWorkerAsync(Paras)

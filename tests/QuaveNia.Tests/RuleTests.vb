@@ -39,18 +39,20 @@ Public Class BackupRuleTests
     End Sub
 
     <Fact>
-    Public Sub ConfirmAnsweredNoSkipsTheCopyAndTheTickedBoxTurnsItOff()
+    Public Sub ConfirmAnsweredNoSkipsTheCopyAndKeepsOldOnesAndTheTickedBoxTurnsItOff()
         SaveSetting("SmartTools", "WdAutoBackup", "DoConfirm", "1")
+        SaveSetting("SmartTools", "WdAutoBackup", "DelPrevBackups", "1")
         Connect()
+        File.WriteAllText(gstrBackupFolder & "2020-01-01  10-00-00 - Report.docx", "old")
         WhenOpen("frmMsgBoxEx", Sub(frm) Press(frm, "Nein"))
         objAddin.CreateBackup(NewFile("Report.docx"))
-        Assert.Empty(Backups)
+        Assert.Equal({"2020-01-01  10-00-00 - Report.docx"}, Backups)
         WhenOpen("frmMsgBoxEx", Sub(frm)
                                     Find(Of CheckBox)(frm, "chkDontAsk").Checked = True
                                     Press(frm, "Ja")
                                 End Sub)
         objAddin.CreateBackup(NewFile("Report.docx"))
-        Assert.Single(Backups)
+        Assert.NotEqual("2020-01-01  10-00-00 - Report.docx", Assert.Single(Backups))
         Assert.False(DoConfirm)
         Assert.Equal("0", GetSetting("SmartTools", "WdAutoBackup", "DoConfirm", ""))
     End Sub
