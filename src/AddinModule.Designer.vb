@@ -68,7 +68,7 @@ Public Partial Class AddinModule
         resources.ApplyResources(Me.adxOBVATORibbonTab, "adxOBVATORibbonTab")
         Me.adxOBVATORibbonTab.Controls.Add(Me.adxOBVATORibbonGroup)
         Me.adxOBVATORibbonTab.Id = "SmartTools"
-        Me.adxOBVATORibbonTab.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.adxOBVATORibbonTab.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         Me.adxOBVATORibbonTab.Shared = True
         '
         'adxOBVATOMenu
@@ -85,13 +85,13 @@ Public Partial Class AddinModule
         '
         Me.rcQuit.Id = "rcQuit"
         Me.rcQuit.IdMso = "FileExit"
-        Me.rcQuit.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.rcQuit.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         '
         'adxBackstageViewSave
         '
         Me.adxBackstageViewSave.Controls.Add(Me.adxBackStageTabSave)
         Me.adxBackstageViewSave.Id = "bvWord"
-        Me.adxBackstageViewSave.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.adxBackstageViewSave.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         '
         'adxOBVATORibbonGroup
         '
@@ -101,7 +101,7 @@ Public Partial Class AddinModule
         Me.adxOBVATORibbonGroup.Controls.Add(Me.sbtnOptions)
         Me.adxOBVATORibbonGroup.Id = "adxRibbonGroupAutoBackup"
         Me.adxOBVATORibbonGroup.ImageTransparentColor = System.Drawing.Color.Transparent
-        Me.adxOBVATORibbonGroup.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.adxOBVATORibbonGroup.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         Me.adxOBVATORibbonGroup.Shared = True
         '
         'rbtnOpenFolder
@@ -110,7 +110,7 @@ Public Partial Class AddinModule
         Me.rbtnOpenFolder.Glyph = Global.QuaveNia.My.Resources.Resources.OpenBackupFolder
         Me.rbtnOpenFolder.Id = "rbtnOpenFolder"
         Me.rbtnOpenFolder.ImageTransparentColor = System.Drawing.Color.Transparent
-        Me.rbtnOpenFolder.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.rbtnOpenFolder.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         Me.rbtnOpenFolder.Size = AddinExpress.MSO.ADXRibbonXControlSize.Large
         '
         'rbtnOnOff
@@ -119,7 +119,7 @@ Public Partial Class AddinModule
         Me.rbtnOnOff.Glyph = Global.QuaveNia.My.Resources.Resources.Toggle_ON
         Me.rbtnOnOff.Id = "rbtnOnOff"
         Me.rbtnOnOff.ImageTransparentColor = System.Drawing.Color.Transparent
-        Me.rbtnOnOff.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.rbtnOnOff.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         Me.rbtnOnOff.Size = AddinExpress.MSO.ADXRibbonXControlSize.Large
         '
         'sbtnOptions
@@ -129,7 +129,7 @@ Public Partial Class AddinModule
         Me.sbtnOptions.Glyph = Global.QuaveNia.My.Resources.Resources.Options
         Me.sbtnOptions.Id = "sbtnOptions"
         Me.sbtnOptions.ImageTransparentColor = System.Drawing.Color.Transparent
-        Me.sbtnOptions.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.sbtnOptions.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         Me.sbtnOptions.Size = AddinExpress.MSO.ADXRibbonXControlSize.Large
         '
         'rmnuOptions
@@ -141,7 +141,7 @@ Public Partial Class AddinModule
         Me.rmnuOptions.Controls.Add(Me.rbtnOptions)
         Me.rmnuOptions.Id = "rmnuOptions"
         Me.rmnuOptions.ImageTransparentColor = System.Drawing.Color.Transparent
-        Me.rmnuOptions.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.rmnuOptions.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         Me.rmnuOptions.Size = AddinExpress.MSO.ADXRibbonXControlSize.Large
         '
         'rbtnInfo
@@ -150,7 +150,7 @@ Public Partial Class AddinModule
         Me.rbtnInfo.Glyph = Global.QuaveNia.My.Resources.Resources.Info
         Me.rbtnInfo.Id = "rbtnInfo"
         Me.rbtnInfo.ImageTransparentColor = System.Drawing.Color.Transparent
-        Me.rbtnInfo.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.rbtnInfo.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         '
         'rbtnHelp
         '
@@ -158,12 +158,12 @@ Public Partial Class AddinModule
         Me.rbtnHelp.Glyph = Global.QuaveNia.My.Resources.Resources.Help
         Me.rbtnHelp.Id = "rbtnHelp"
         Me.rbtnHelp.ImageTransparentColor = System.Drawing.Color.Transparent
-        Me.rbtnHelp.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.rbtnHelp.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         '
         'rSep1
         '
         Me.rSep1.Id = "rSep1"
-        Me.rSep1.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.rSep1.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         '
         'rbtnOptions
         '
@@ -171,7 +171,7 @@ Public Partial Class AddinModule
         Me.rbtnOptions.Glyph = Global.QuaveNia.My.Resources.Resources.Options
         Me.rbtnOptions.Id = "rbtnOptions"
         Me.rbtnOptions.ImageTransparentColor = System.Drawing.Color.Transparent
-        Me.rbtnOptions.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.rbtnOptions.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         '
         'adxPopupOBVATO
         '
@@ -211,7 +211,7 @@ Public Partial Class AddinModule
         '
         Me.adxBackStageTabSave.Id = "adxBackStageTabSave"
         Me.adxBackStageTabSave.IdMso = "TabSave"
-        Me.adxBackStageTabSave.Ribbons = CType(1048576, AddinExpress.MSO.ADXRibbons)
+        Me.adxBackStageTabSave.Ribbons = AddinExpress.MSO.ADXRibbons.msrWordDocument
         '
         'AddinModule
         '

@@ -228,9 +228,9 @@ Partial Public Class AddinModule
         ' Large buttons ("0") get a two-line caption, and small buttons get a single line joined
         ' by a comma.
         If strTemp = "0" Then
-            rbtnOnOff.Caption = IIf(CurrLang = 0, IIf(IsActive, "Status: Aktiv", "Status: Inaktiv") & vbNewLine & IIf(IsActive, "Ausschalten", "Einschalten"), IIf(IsActive, "Status: Active", "Status: Inactive") & vbNewLine & IIf(IsActive, "Switch OFF", "Switch ON"))
+            rbtnOnOff.Caption = IIf(CurrLang = eLanguage.German, IIf(IsActive, "Status: Aktiv", "Status: Inaktiv") & vbNewLine & IIf(IsActive, "Ausschalten", "Einschalten"), IIf(IsActive, "Status: Active", "Status: Inactive") & vbNewLine & IIf(IsActive, "Switch OFF", "Switch ON"))
         Else
-            rbtnOnOff.Caption = IIf(CurrLang = 0, IIf(IsActive, "Status: Aktiv, ", "Status: Inaktiv, ") & IIf(IsActive, "Ausschalten", "Einschalten"), IIf(IsActive, "Status: Active, ", "Status: Inactive, ") & IIf(IsActive, "switch off", "switch on"))
+            rbtnOnOff.Caption = IIf(CurrLang = eLanguage.German, IIf(IsActive, "Status: Aktiv, ", "Status: Inaktiv, ") & IIf(IsActive, "Ausschalten", "Einschalten"), IIf(IsActive, "Status: Active, ", "Status: Inactive, ") & IIf(IsActive, "switch off", "switch on"))
         End If
     End Sub
 
@@ -410,9 +410,9 @@ Partial Public Class AddinModule
             strBackupDest = AddSlash(gstrBackupFolder) & strBackupName
 
             If DoConfirm Then
-                strMessage = IIf(CurrLang = 0, "Backup von " & vbNewLine & vbNewLine & filename & vbNewLine & vbNewLine & "anlegen unter" & vbNewLine & vbNewLine & strBackupDest,
+                strMessage = IIf(CurrLang = eLanguage.German, "Backup von " & vbNewLine & vbNewLine & filename & vbNewLine & vbNewLine & "anlegen unter" & vbNewLine & vbNewLine & strBackupDest,
                                                 "Create backup of " & vbNewLine & vbNewLine & filename & vbNewLine & vbNewLine & "as" & vbNewLine & vbNewLine & strBackupDest)
-                lngResult = MsgBoxEx(strMessage, IIf(CurrLang = 0, {"Ja", "Nein", "Deaktivieren"}, {"Yes", "No", "Deactivate"}), eIcons.vbQuestion, 0, 0, True, txtTitel, "", "", -1, -1, 0, Nothing, False, False, False)
+                lngResult = MsgBoxEx(strMessage, IIf(CurrLang = eLanguage.German, {"Ja", "Nein", "Deaktivieren"}, {"Yes", "No", "Deactivate"}), eIcons.vbQuestion, 0, 0, True, txtTitel, "", "", -1, -1, 0, Nothing, False, False, False)
                 ' A result above 256 carries an extra 256 on top of the button number: 1 Yes, 2
                 ' No, 3 Deactivate. For example, 259 turns confirmation off and then deactivates
                 ' backups.
@@ -489,7 +489,7 @@ Partial Public Class AddinModule
                 If DoSound Then My.Computer.Audio.Play(My.Resources.AutoBackup, AudioPlayMode.Background)
             Catch ex As Exception
                 gobjLogger.Error("! Error creating backup: " & Err.Description & vbNewLine & "  " & filename & vbNewLine & "  " & strBackupDest)
-                strMessage = IIf(CurrLang = 0, "Fehler beim Anlegen des Backups: " & Err.Description & vbNewLine & vbNewLine & filename & vbNewLine & strBackupDest, "Error creating backup: " & Err.Description & vbNewLine & vbNewLine & filename & vbNewLine & strBackupDest)
+                strMessage = IIf(CurrLang = eLanguage.German, "Fehler beim Anlegen des Backups: " & Err.Description & vbNewLine & vbNewLine & filename & vbNewLine & strBackupDest, "Error creating backup: " & Err.Description & vbNewLine & vbNewLine & filename & vbNewLine & strBackupDest)
                 MsgBoxEx(strMessage, Nothing, eIcons.vbStop, 0, 0, False, txtTitel, "", "", -1, -1, 0, Nothing, False, False, False)
             Finally
                 ' After an error in the online branch too, the separate instance ends and the flag clears.
@@ -599,9 +599,9 @@ CB_On_ERR_Exit:
         strBackupDest = AddSlash(gstrBackupFolder) & strBackupName
 
         If DoConfirm Then
-            strMessage = IIf(CurrLang = 0, "Backup von " & vbNewLine & vbNewLine & strFilename & vbNewLine & vbNewLine & "anlegen unter" & vbNewLine & vbNewLine & strBackupDest,
+            strMessage = IIf(CurrLang = eLanguage.German, "Backup von " & vbNewLine & vbNewLine & strFilename & vbNewLine & vbNewLine & "anlegen unter" & vbNewLine & vbNewLine & strBackupDest,
                                             "Create backup of " & vbNewLine & vbNewLine & strFilename & vbNewLine & vbNewLine & "as" & vbNewLine & vbNewLine & strBackupDest)
-            lngResult = MsgBoxEx(strMessage, IIf(CurrLang = 0, {"Ja", "Nein", "Deaktivieren"}, {"Yes", "No", "Deactivate"}), eIcons.vbQuestion, 0, 0, True, txtTitel, "", "", -1, -1, 0, Nothing, False, False, False)
+            lngResult = MsgBoxEx(strMessage, IIf(CurrLang = eLanguage.German, {"Ja", "Nein", "Deaktivieren"}, {"Yes", "No", "Deactivate"}), eIcons.vbQuestion, 0, 0, True, txtTitel, "", "", -1, -1, 0, Nothing, False, False, False)
             ' A result above 256 carries an extra 256 on top of the button number. That part turns
             ' confirmation off and stores the setting; the remainder is the button: 1 Yes, 2 No, 3
             ' Deactivate. For example, 258 turns confirmation off and then acts as No.
@@ -670,7 +670,7 @@ CB_On_ERR_Exit:
             If DoSound Then My.Computer.Audio.Play(My.Resources.AutoBackup, AudioPlayMode.Background)
         Else
             gobjLogger.Error("! Error creating backup: " & Err.Description & vbNewLine & "  " & strFilename & vbNewLine & "  " & strBackupDest)
-            strMessage = IIf(CurrLang = 0, "Fehler beim Anlegen des Backups: " & Err.Description & vbNewLine & vbNewLine & strFilename & vbNewLine & strBackupDest, "Error creating backup: " & Err.Description & vbNewLine & vbNewLine & strFilename & vbNewLine & strBackupDest)
+            strMessage = IIf(CurrLang = eLanguage.German, "Fehler beim Anlegen des Backups: " & Err.Description & vbNewLine & vbNewLine & strFilename & vbNewLine & strBackupDest, "Error creating backup: " & Err.Description & vbNewLine & vbNewLine & strFilename & vbNewLine & strBackupDest)
             MsgBoxEx(strMessage, Nothing, eIcons.vbStop, 0, 0, False, txtTitel, "", "", -1, -1, 0, Nothing, False, False, False)
         End If
 

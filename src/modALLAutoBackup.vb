@@ -152,7 +152,7 @@ Public Module modALLAutoBackup
         ' 99999 is the largest five-digit number, so no further name fits the format.
         If tempNum >= 99999 Then
             Beep()
-            MsgBox(IIf(CurrLang = 0, "Automatische Nummerierung konnte keine freie Nummer finden...", "Automatic numbering wasn't able to find an unused number..."), vbExclamation, txtTitel)
+            MsgBox(IIf(CurrLang = eLanguage.German, "Automatische Nummerierung konnte keine freie Nummer finden...", "Automatic numbering wasn't able to find an unused number..."), vbExclamation, txtTitel)
             Exit Function
         End If
 
