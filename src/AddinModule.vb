@@ -438,12 +438,12 @@ Partial Public Class AddinModule
                 strMask = ""
                 If DoDate Then
                     If DateInFront Then
-                        ' Matches names built at 645, for example "yyyy-MM-dd  HH-mm-ss - Report"
+                        ' Matches names built above, for example "yyyy-MM-dd  HH-mm-ss - Report"
                         ' plus the extension. The two spaces between date and time must stay the
                         ' same in both places.
                         strMask = "????-??-??  ??-??-?? - " & IO.Path.GetFileNameWithoutExtension(FilenameOnly(filename))
                     Else
-                        ' Matches names built at 647, for example "Report - yyyy-MM-dd  HH-mm-ss"
+                        ' Matches names built above, for example "Report - yyyy-MM-dd  HH-mm-ss"
                         ' plus the extension.
                         strMask = IO.Path.GetFileNameWithoutExtension(FilenameOnly(filename)) & " - ????-??-??  ??-??-??"
                     End If
@@ -523,8 +523,8 @@ CB_On_ERR_Exit:
         Dim strMessage As String
         On Error Resume Next
 
-        ' The Save at 753 and the separate Word instance at 832 both run with IsMySaveAs set, so
-        ' any save event they raise returns here instead of starting a second backup.
+        ' The Save below and the separate Word instance further down both run with IsMySaveAs set,
+        ' so any save event they raise returns here instead of starting a second backup.
         If IsMySaveAs Then Exit Sub
 
         ' While the backstage view is open, this handler only goes on for a document that is
@@ -625,7 +625,7 @@ CB_On_ERR_Exit:
             strMask = ""
             If DoDate Then
                 If DateInFront Then
-                    ' Must keep the same layout as the name built at 800, including the two spaces
+                    ' Must keep the same layout as the name built above, including the two spaces
                     ' between date and time.
                     strMask = "????-??-??  ??-??-?? - " & IO.Path.GetFileNameWithoutExtension(FilenameOnly(strFilename))
                 Else
@@ -644,8 +644,8 @@ CB_On_ERR_Exit:
                 IO.File.Delete(objOldBackup.FullName)
             Next
         End If
-        ' Errors are resumed silently in this handler, so Err is cleared here. Err.Number at 846
-        ' then reflects only the copy step.
+        ' Errors are resumed silently in this handler, so Err is cleared here. Err.Number after the
+        ' copy then reflects only that step.
         Err.Clear()
         ' Same read-only open and SaveAs in a separate instance as in CreateBackup, used because a
         ' URL cannot be copied with FileCopy.
