@@ -258,7 +258,7 @@ Partial Public Class AddinModule
 
     Private Sub rdlOptions_OnClick(sender As Object, control As IRibbonControl, pressed As Boolean) Handles sbtnOptions.OnClick, rbtnOptions.OnClick
         On Error Resume Next
-        Dim s As String
+        Dim strTag As String
         Dim strLastLang As String
         Dim objfrm As frmAutoBackup
 
@@ -274,7 +274,7 @@ Partial Public Class AddinModule
             objfrm = New frmAutoBackup
             With objfrm
                 .ShowDialog()
-                s = .Tag
+                strTag = .Tag
                 .Dispose()
             End With
             DoEvents()
@@ -307,7 +307,7 @@ Partial Public Class AddinModule
                 UpdateRibbonUI()
             End If
 
-        Loop While s = "!"    ' Return "!" means: repeat calling the dialog!
+        Loop While strTag = "!"    ' Return "!" means: repeat calling the dialog!
 
     End Sub
 
@@ -315,7 +315,7 @@ Partial Public Class AddinModule
         On Error Resume Next
         Dim strTag As String
         Dim wdApp As Microsoft.Office.Interop.Word.Application
-        Dim frmTempres As frmAutoBackup
+        Dim objfrm As frmAutoBackup
 
         ' Lange Laufzeit? Zuerst kontrolieren, ob die Laufzeit noch OK ist
         CheckLicenses()
@@ -324,8 +324,8 @@ Partial Public Class AddinModule
         wdApp = gobjWord
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-        frmTempres = New frmAutoBackup
-        With frmTempres
+        objfrm = New frmAutoBackup
+        With objfrm
             .ShowDialog()
             strTag = .Tag
             .Close()
@@ -335,7 +335,7 @@ Partial Public Class AddinModule
 
         System.Windows.Forms.Cursor.Current = Cursors.Default
         wdApp = Nothing
-        frmTempres = Nothing
+        objfrm = Nothing
 
 
     End Sub

@@ -193,7 +193,7 @@ Public Class frmAutoBackup
 
         ' Called directly to place the cloud buttons. Startup is still True, so the handler stops
         ' after the layout and saves nothing.
-        obFoldertypeXXX_CheckedChanged(obLocalFolder, Nothing)
+        obFolderType_CheckedChanged(obLocalFolder, Nothing)
         lblFolder.Text = AdjustedPath(gstrBackupFolder, lblFolder, False, 0, Nothing)
         ttForm.SetToolTip(lblFolder, gstrBackupFolder)
 
@@ -254,7 +254,7 @@ Public Class frmAutoBackup
     ''' </summary>
     Public Sub InitCloudDrives()
 
-        Dim strPathXX As String
+        Dim strBaseFolder As String
         Dim strPath As String = ""
 
         On Error Resume Next
@@ -292,12 +292,12 @@ Public Class frmAutoBackup
 
         obDropBox.Enabled = (strPath <> "")
         If obDropBox.Enabled Then
-            strPathXX = strPath
-            If Not Directory.Exists(strPathXX) Then
-                MsgBoxError("Dropbox ist nicht mit den Standardeinstellungen installiert, Basisordner '" & strPathXX & "' nicht gefunden - bitte in den Optionen unter 'Basisordner/Dropbox' einstellen...", "", "", False)
+            strBaseFolder = strPath
+            If Not Directory.Exists(strBaseFolder) Then
+                MsgBoxError("Dropbox ist nicht mit den Standardeinstellungen installiert, Basisordner '" & strBaseFolder & "' nicht gefunden - bitte in den Optionen unter 'Basisordner/Dropbox' einstellen...", "", "", False)
             End If
-            ttForm.SetToolTip(obDropBox, strPathXX)
-            obDropBox.Tag = strPathXX
+            ttForm.SetToolTip(obDropBox, strBaseFolder)
+            obDropBox.Tag = strBaseFolder
         End If
 
         ' ------
@@ -312,15 +312,15 @@ Public Class frmAutoBackup
 
         obOneDrive.Enabled = (strPath <> "")
         If obOneDrive.Enabled Then
-            strPathXX = strPath
-            If strPathXX = "" Then strPathXX = AddSlash(Environ("USERPROFILE")) & "SkyDrive"
-            If Not Directory.Exists(strPathXX) Then strPathXX = AddSlash(Environ("USERPROFILE")) & "OneDrive"
-            If Not Directory.Exists(strPathXX) Then
-                MsgBoxError("OneDrive ist nicht mit den Standardeinstellungen installiert, Basisordner '" & strPathXX & "' nicht gefunden - bitte in den Optionen unter 'Basisordner/OneDrive' einstellen...", "", "", False)
+            strBaseFolder = strPath
+            If strBaseFolder = "" Then strBaseFolder = AddSlash(Environ("USERPROFILE")) & "SkyDrive"
+            If Not Directory.Exists(strBaseFolder) Then strBaseFolder = AddSlash(Environ("USERPROFILE")) & "OneDrive"
+            If Not Directory.Exists(strBaseFolder) Then
+                MsgBoxError("OneDrive ist nicht mit den Standardeinstellungen installiert, Basisordner '" & strBaseFolder & "' nicht gefunden - bitte in den Optionen unter 'Basisordner/OneDrive' einstellen...", "", "", False)
             End If
 
-            ttForm.SetToolTip(obOneDrive, strPathXX)
-            obOneDrive.Tag = strPathXX
+            ttForm.SetToolTip(obOneDrive, strBaseFolder)
+            obOneDrive.Tag = strBaseFolder
         End If
 
         ' ------
@@ -333,15 +333,15 @@ Public Class frmAutoBackup
 
             ' A saved GoogleDriveBase setting takes precedence over the default folder in the user
             ' profile.
-            strPathXX = GetSetting("SmartTools", "WdAutoBackup", "GoogleDriveBase", "")
-            If strPathXX = "" Then strPathXX = AddSlash(Environ("USERPROFILE")) & "Google Drive"
+            strBaseFolder = GetSetting("SmartTools", "WdAutoBackup", "GoogleDriveBase", "")
+            If strBaseFolder = "" Then strBaseFolder = AddSlash(Environ("USERPROFILE")) & "Google Drive"
 
-            If Not Directory.Exists(strPathXX) Then
-                MsgBoxError("Google Drive ist nicht mit den Standardeinstellungen installiert, Basisordner '" & strPathXX & "' nicht gefunden - bitte in den Optionen unter 'Basisordner/Google Drive' einstellen...", "", "", False)
+            If Not Directory.Exists(strBaseFolder) Then
+                MsgBoxError("Google Drive ist nicht mit den Standardeinstellungen installiert, Basisordner '" & strBaseFolder & "' nicht gefunden - bitte in den Optionen unter 'Basisordner/Google Drive' einstellen...", "", "", False)
             End If
 
-            ttForm.SetToolTip(obGDrive, strPathXX)
-            obGDrive.Tag = strPathXX
+            ttForm.SetToolTip(obGDrive, strBaseFolder)
+            obGDrive.Tag = strBaseFolder
         End If
 
     End Sub
@@ -453,7 +453,7 @@ Public Class frmAutoBackup
         RibbonUpdate = True
     End Sub
 
-    Private Sub obFoldertypeXXX_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles obLocalFolder.CheckedChanged, obDropBox.CheckedChanged, obOneDrive.CheckedChanged, obGDrive.CheckedChanged
+    Private Sub obFolderType_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles obLocalFolder.CheckedChanged, obDropBox.CheckedChanged, obOneDrive.CheckedChanged, obGDrive.CheckedChanged
         Dim rbList() As RadioButton = New RadioButton() {obDropBox, obOneDrive, obGDrive}
         Dim xPos As Integer
         Dim rbObj As RadioButton

@@ -56,8 +56,8 @@ Public Module modALLAutoBackup
     End Function
 
     Public Function URLToLocalOneDrivePath(ByVal strSource As String) As String
-        Dim curlocalfolge As String = GetLocalOneDriveFolder()
-        If curlocalfolge = "" Then
+        Dim strLocalFolder As String = GetLocalOneDriveFolder()
+        If strLocalFolder = "" Then
             URLToLocalOneDrivePath = ""
             Exit Function
         End If
@@ -69,9 +69,9 @@ Public Module modALLAutoBackup
             StrArray = Split(strSource, "/")
             Dim i As Integer
             For i = 4 To UBound(StrArray)
-                curlocalfolge = curlocalfolge & StrArray(i) & "\"
+                strLocalFolder = strLocalFolder & StrArray(i) & "\"
             Next i
-            URLToLocalOneDrivePath = AddSlash(curlocalfolge)
+            URLToLocalOneDrivePath = AddSlash(strLocalFolder)
         Catch objException As Exception
             gobjLogger.Error("! URLToLocalOneDrivePath: ", objException)
         End Try
