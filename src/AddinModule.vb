@@ -313,28 +313,23 @@ Partial Public Class AddinModule
 
     Private Sub mbtnRunAddIn_Click(sender As Object) Handles mbtnRunAddIn.Click
         On Error Resume Next
-        Dim strTag As String
-        Dim wdApp As Microsoft.Office.Interop.Word.Application
         Dim objfrm As frmAutoBackup
 
         ' Lange Laufzeit? Zuerst kontrolieren, ob die Laufzeit noch OK ist
         CheckLicenses()
 
 
-        wdApp = gobjWord
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
         objfrm = New frmAutoBackup
         With objfrm
             .ShowDialog()
-            strTag = .Tag
             .Close()
             .Dispose()
         End With
 
 
         System.Windows.Forms.Cursor.Current = Cursors.Default
-        wdApp = Nothing
         objfrm = Nothing
 
 
@@ -342,13 +337,12 @@ Partial Public Class AddinModule
 
     Private Sub mbtnOpenFolder_Click(sender As Object) Handles mbtnOpenFolder.Click
         On Error Resume Next
-        Dim lngProcessID As Long
 
         ' Lange Laufzeit? Zuerst kontrolieren, ob die Laufzeit noch OK ist
         If CheckLicenses() Then Exit Sub
 
         ' The path is quoted so that folders with spaces open correctly.
-        lngProcessID = Shell("explorer.exe " & Chr(34) & gstrBackupFolder & Chr(34), AppWinStyle.NormalFocus)
+        Shell("explorer.exe " & Chr(34) & gstrBackupFolder & Chr(34), AppWinStyle.NormalFocus)
 
     End Sub
 
@@ -366,7 +360,6 @@ Partial Public Class AddinModule
         Dim strMask As String
         Dim lngResult As Long
         Dim strBackupDest As String = ""
-        Dim strBackupPath As String = ""
         Dim strBackupName As String = ""
         Dim strMessage As String = ""
         Dim wdApp As Microsoft.Office.Interop.Word.Application = Nothing
@@ -381,7 +374,6 @@ Partial Public Class AddinModule
 
             strBackupDest = filename
 
-            strBackupPath = PathOnly(strBackupDest)
             strBackupName = FilenameOnly(strBackupDest)
 
             If ExclNormalDot Then
@@ -512,7 +504,6 @@ CB_On_ERR_Exit:
     Private Sub adxWordEvents_DocumentBeforeSave(ByVal sender As Object, ByVal e As AddinExpress.MSO.ADXHostBeforeSaveEventArgs)
         Dim strMask As String
         Dim strBackupDest As String
-        Dim strBackupPath As String
         Dim strBackupName As String
         Dim lngResult As Long
         Dim dlgBackup As Microsoft.Office.Interop.Word.Dialog = Nothing
@@ -572,7 +563,6 @@ CB_On_ERR_Exit:
         End If
 
         strFilename = e.HostObject.FullName
-        strBackupPath = e.HostObject.Path
         strBackupName = FilenameOnly(strFilename)
 
         If ExclNormalDot Then

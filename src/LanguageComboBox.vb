@@ -166,7 +166,6 @@ Public Class LanguageComboBox
                     ' get text size
                     Dim ySize As System.Drawing.SizeF = e.Graphics.MeasureString(item.Text, e.Font)
 
-                    Dim yWidth As Single = ySize.Width
                     Dim yHeight As Single = ySize.Height
                     Dim yHeightOffset As Int32 = 0
 
@@ -224,7 +223,7 @@ Public Class LanguageComboBox
         For i = 0 To Items.Count - 1
             ' StartsWith with one string argument compares case-sensitively using the current
             ' culture.
-            If ((CType(Items.Item(i), LanguageComboBoxItem)).Text?.StartsWith(strText)) Then
+            If Items.Item(i).Text?.StartsWith(strText) Then
                 MyBase.SelectedIndex = i
                 Exit For
             End If

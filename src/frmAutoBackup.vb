@@ -136,7 +136,6 @@ Public Class frmAutoBackup
                 End If
             Else
                 ' now reading DropboxFolder from json ...
-                strPath = strPath
                 obDropBox.Enabled = True
             End If
         End If
@@ -501,7 +500,6 @@ Public Class frmAutoBackup
 
     Private Sub btnOpenFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenFolder.Click
 
-        Dim intRtn As Integer
         Dim intResult As Integer
         Dim strFolder As String
         On Error Resume Next
@@ -530,7 +528,7 @@ Public Class frmAutoBackup
         CreatePathDirs(strFolder)
 
         ' The path is quoted so folders with spaces open correctly.
-        intRtn = Shell("explorer.exe """ & strFolder & """", vbNormalFocus, False, -1)
+        Shell("explorer.exe """ & strFolder & """", vbNormalFocus, False, -1)
 
     End Sub
 
