@@ -1,7 +1,7 @@
 Imports AddinExpress.MSO
 
 ''' <summary>The add-in in Word: start, backups on save, Save As and close, on/off, quit.</summary>
-Public Class WordJobTests
+Public Class WordTests
     Inherits AddinTest
 
     <Fact>
@@ -104,7 +104,7 @@ Public Class WordJobTests
 
 End Class
 
-Public Class Word12JobTests
+Public Class Word12Tests
     Inherits AddinTest
 
     Public Sub New()
